@@ -17,7 +17,6 @@ Module mdlMain
                     Console.WriteLine(o.errnr.ToString())
                 End If
                 o.Dispose()
-                o = Nothing
             End Using
         Catch ex As Exception
             Main = -1
