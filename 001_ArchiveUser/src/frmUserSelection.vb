@@ -140,7 +140,7 @@ Public Class frmUserSelection
                             If objADE.Properties.Item("msExchHideFromAddressLists").Value = True Then
                                 If MsgBox("The User " & objADE.Properties.Item("displayname").Value.ToString & " (" & objADE.Properties.Item("samaccountname").Value.ToString & ") is currently hidden from all adress lists. To export the mailbox this has to be changed. Do you want to change this property?", MsgBoxStyle.YesNo, msgtitle) = MsgBoxResult.Yes Then
                                     Try
-                                        objADE.Properties.Item("msExchHideFromAddressLists").Value = False
+                                        objADE.Properties.Item("msExchHideFromAddressLists").Value = "FALSE"
                                         objADE.CommitChanges()
                                     Catch ex As Exception
                                         MsgBox("Error changing 'msExchHideFromAddressLists': " & ex.Message, MsgBoxStyle.Critical, msgtitle)
@@ -609,7 +609,7 @@ Public Class frmUserSelection
                             Try
                                 ' Deletion runs last and only when no earlier step set bError, so
                                 ' a failed mailbox export, XML export, folder move, zip or PST
-                                ' delete keeps the account. The DN is looked up again by
+                                ' delete keeps the account. The path is looked up again by
                                 ' SAMAccountName instead of using the Tag path.
                                 If chkDelete.Checked = True Then
                                     If bError = False Then
@@ -621,7 +621,7 @@ Public Class frmUserSelection
 
                                         My.Application.DoEvents()
                                         Dim de As System.DirectoryServices.DirectoryEntry
-                                        de = New System.DirectoryServices.DirectoryEntry("LDAP://" & resAD(currentNodeItem.SubItems(0).Text, "distinguishedname", True, "user", ";", "SAMAccountName"))
+                                        de = New System.DirectoryServices.DirectoryEntry(resAD(currentNodeItem.SubItems(0).Text, "adspath", True, "user", ";", "SAMAccountName"))
                                         ' DeleteTree removes the user object together with any
                                         ' child objects below it in the directory.
                                         de.DeleteTree()

@@ -54,7 +54,7 @@ Module mdlFunctions
     Public Function getExchangeServerBySamAcc(ByVal strSAMAccountName As String)
         Try
             Dim objUser As DirectoryEntry
-            objUser = New DirectoryEntry("LDAP://" & resAD(strSAMAccountName, "distinguishedname", True, "user", ";", "SAMAccountName"))
+            objUser = New DirectoryEntry(resAD(strSAMAccountName, "adspath", True, "user", ";", "SAMAccountName"))
             ' The server is the text after the last "=", so a value ending in "/cn=SRV01" yields
             ' "SRV01". Any failure, including no matching account, returns "".
             Dim x As String() = objUser.Properties("msExchHomeServerName").Value.ToString.Split(New Char() {"="c})
@@ -132,8 +132,6 @@ Module mdlFunctions
             For Each folder In olRoot.Folders
                 itemcount += 1
                 folderSize += _getMAPIFolderSize(folder, itemcount)
-                Tempr = folder.Fields(CdoPR_MESSAGE_SIZE)
-                folderSize += Tempr
             Next
             Dim tstr As TimeSpan = Now - stTime
             ' Bytes to megabytes: 52,428,800 bytes gives 50.
@@ -187,10 +185,10 @@ Module mdlFunctions
         Dim exportError As Boolean = False
 
         Dim procInfo As New ProcessStartInfo
-        procInfo.FileName = System.Windows.Forms.Application.StartupPath & "\nsMB2PST.exe"
-        ' The three values are joined with commas and no quoting, so a value that contains a comma
-        ' or a space changes the argument string the helper receives.
-        procInfo.Arguments = "" & strExchangeServer & "," & strMailbox & "," & strPSTPath
+        procInfo.FileName = IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "nsMB2PST.exe")
+        ' The three values are joined with commas and quoted as one argument, so spaces and
+        ' backslashes reach the helper unchanged; a comma inside a value still shifts the values.
+        procInfo.Arguments = """" & strExchangeServer & "," & strMailbox & "," & strPSTPath & """"
         procInfo.WindowStyle = ProcessWindowStyle.Hidden
         procInfo.RedirectStandardError = True
         procInfo.RedirectStandardOutput = True
@@ -264,7 +262,7 @@ Module mdlFunctions
     Public Sub _writeUserInfoXML(ByVal pstrUserSAMAccountName As String, ByVal pstrXMLFilePath As String)
 
         Dim objUser As DirectoryEntry
-        objUser = New DirectoryEntry("LDAP://" & resAD(pstrUserSAMAccountName, "distinguishedname", True, "user", ";", "SAMAccountName"))
+        objUser = New DirectoryEntry(resAD(pstrUserSAMAccountName, "adspath", True, "user", ";", "SAMAccountName"))
 
 
         For Each p As String In objUser.Properties.PropertyNames
