@@ -1,0 +1,40 @@
+Imports System.IO.Compression
+
+''' <summary>nsMB2PST as ArchiveUser starts it: one argument "server,mailbox,pstpath".</summary>
+Public Class HelperTests
+    Private Shared Function RunHelper(ByVal argument As String, ByRef output As String) As Integer
+        Dim info As New ProcessStartInfo(Path.Combine(Application.StartupPath, "nsMB2PST.exe"), """" & argument & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using helper = Process.Start(info)
+            output = helper.StandardOutput.ReadToEnd()
+            helper.WaitForExit()
+            Return helper.ExitCode
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub Helper_CopiesEveryFolderAndMessageIntoThePST()
+        Dim pst = NewFolder() & "\jdoe.pst"
+        Assert.Equal(0, RunHelper("MAIL01,jdoe," & pst, ""))
+        Dim mailbox = Path.Combine(Environment.GetEnvironmentVariable("EXCHANGE_STORE"), "MAIL01", "jdoe")
+        Dim expected = Directory.GetFileSystemEntries(mailbox, "*", SearchOption.AllDirectories).Select(Function(e) e.Substring(mailbox.Length + 1) & If(Directory.Exists(e), "/", ":" & New FileInfo(e).Length))
+        Using zip = ZipFile.OpenRead(pst)
+            Assert.Equal(expected.OrderBy(Function(e) e), zip.Entries.Select(Function(e) e.FullName & If(e.Name = "", "", ":" & e.Length)).OrderBy(Function(e) e))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Helper_UnknownMailbox_PrintsTheErrorAndFails()
+        Dim output As String = Nothing
+        Assert.Equal(-1 And &HFF, RunHelper("MAIL01,nobody," & NewFolder() & "\nobody.pst", output))
+        Dim lines = output.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Contains("nobody", lines(0))
+        Assert.True(Integer.TryParse(lines(1), Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub Helper_FewerThanThreeValues_FailsSilently()
+        Dim output As String = Nothing
+        Assert.Equal(-1 And &HFF, RunHelper("a,b", output))
+        Assert.Equal("", output)
+    End Sub
+End Class
