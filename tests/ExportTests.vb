@@ -100,7 +100,14 @@ Public Class ExportTests
                        form.txtDestinationFolder.Text = NewFolder()
                        form.chkExport2PST.Checked = True
                        Dim before = nsMB2PST_PID
-                       ui.WhenReady(Function() nsMB2PST_PID <> before, Sub() ArchiveUser.My.MyProject.Forms.frmStatus.cmdCancel.PerformClick())
+                       Dim helperRuns = Function()
+                                            Try
+                                                Return nsMB2PST_PID <> before AndAlso Not Process.GetProcessById(nsMB2PST_PID).HasExited
+                                            Catch ex As ArgumentException
+                                                Return False
+                                            End Try
+                                        End Function
+                       ui.WhenReady(helperRuns, Sub() ArchiveUser.My.MyProject.Forms.frmStatus.cmdCancel.PerformClick())
                        ui.Answer("Yes")
                        ui.Answer("Yes")
                        form.cmdExport.PerformClick()
