@@ -39,9 +39,11 @@ Friend Module Sample
         form.Show()
         ' Without a window manager a form becomes the active form only once X gives it the focus.
         Process.Start("xdotool", "windowfocus --sync " & form.Handle.ToString()).WaitForExit()
-        While Form.ActiveForm Is Nothing
+        For i = 1 To 100
             Application.DoEvents()
-        End While
+            If Form.ActiveForm IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(50)
+        Next
         Return form
     End Function
 
