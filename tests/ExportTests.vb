@@ -2,8 +2,6 @@ Imports System.IO.Compression
 Imports ArchiveUser
 
 Public Class ExportTests
-    Private Shared ReadOnly Mailbox As String = Path.Combine(Environment.GetEnvironmentVariable("EXCHANGE_STORE"), "MAIL01", "jdoe")
-
     <Fact>
     Public Sub GetSizes_ShowsFolderAndMailboxSizes()
         Ui.Run(Sub(ui)

@@ -15,8 +15,7 @@ Public Class HelperTests
     Public Sub Helper_CopiesEveryFolderAndMessageIntoThePST()
         Dim pst = NewFolder() & "\jdoe.pst"
         Assert.Equal(0, RunHelper("MAIL01,jdoe," & pst, ""))
-        Dim mailbox = Path.Combine(Environment.GetEnvironmentVariable("EXCHANGE_STORE"), "MAIL01", "jdoe")
-        Dim expected = Directory.GetFileSystemEntries(mailbox, "*", SearchOption.AllDirectories).Select(Function(e) e.Substring(mailbox.Length + 1) & If(Directory.Exists(e), "/", ":" & New FileInfo(e).Length))
+        Dim expected = Directory.GetFileSystemEntries(Mailbox, "*", SearchOption.AllDirectories).Select(Function(e) e.Substring(Mailbox.Length + 1) & If(Directory.Exists(e), "/", ":" & New FileInfo(e).Length))
         Using zip = ZipFile.OpenRead(pst)
             Assert.Equal(expected.OrderBy(Function(e) e), zip.Entries.Select(Function(e) e.FullName & If(e.Name = "", "", ":" & e.Length)).OrderBy(Function(e) e))
         End Using

@@ -6,6 +6,9 @@ Imports ArchiveUser
 ''' The sample domain of the stand-in directory, and the ways the tests reach the program's forms.
 ''' </summary>
 Friend Module Sample
+    ''' <summary>jdoe's mailbox in the stand-in mail store.</summary>
+    Friend ReadOnly Mailbox As String = Path.Combine(Environment.GetEnvironmentVariable("EXCHANGE_STORE"), "MAIL01", "jdoe")
+
     ''' <summary>jdoe's entry, found as the program finds it.</summary>
     Function Jdoe() As DirectoryEntry
         Return New DirectoryEntry(resAD("jdoe", "adspath", True, "user", ";", "SAMAccountName"))
