@@ -13,7 +13,7 @@ Public Class HelperTests
 
     <Fact>
     Public Sub Helper_CopiesEveryFolderAndMessageIntoThePST()
-        Dim pst = NewFolder() & "\jdoe.pst"
+        Dim pst = NewFolder() & "\jdoe backup.pst"
         Assert.Equal(0, RunHelper("MAIL01,jdoe," & pst, ""))
         Dim expected = Directory.GetFileSystemEntries(Mailbox, "*", SearchOption.AllDirectories).Select(Function(e) e.Substring(Mailbox.Length + 1) & If(Directory.Exists(e), "/", ":" & New FileInfo(e).Length))
         Using zip = ZipFile.OpenRead(pst)
