@@ -3,7 +3,8 @@ Module mdlMain
     Public Function Main() As Integer
         Try
             ' Expects "server,mailbox,path". With fewer than three parts the indexing throws, and
-            ' the program returns -1 without printing anything. Quotes around the argument are taken off first.
+            ' the program returns -1 without printing anything.
+            ' Quotes around the argument are taken off first.
             Dim arguments() As String = Command.Replace("""", "").Split(","c)
             Dim strExchangeserver As String = arguments(0)
             Dim strMailbox As String = arguments(1)
