@@ -13,11 +13,23 @@ Public Class HelperTests
 
     <Fact>
     Public Sub Helper_CopiesEveryFolderAndMessageIntoThePST()
-        Dim pst = NewFolder() & "\jdoe backup.pst"
+        Dim pst = NewFolder() & "\jdoe, backup.pst"
         Assert.Equal(0, RunHelper("MAIL01,jdoe," & pst, ""))
         Dim expected = Directory.GetFileSystemEntries(Mailbox, "*", SearchOption.AllDirectories).Select(Function(e) e.Substring(Mailbox.Length + 1) & If(Directory.Exists(e), "/", ":" & New FileInfo(e).Length))
         Using zip = ZipFile.OpenRead(pst)
             Assert.Equal(expected.OrderBy(Function(e) e), zip.Entries.Select(Function(e) e.FullName & If(e.Name = "", "", ":" & e.Length)).OrderBy(Function(e) e))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Export_RecordsTheHelpersProcessIdAndWaitsForIt()
+        Dim pst = NewFolder() & "\jdoe, backup.pst"
+        nsMB2PST_PID = 0
+        Call New csExport("MAIL01", "jdoe", pst).run()
+        Assert.NotEqual(0, nsMB2PST_PID)
+        Assert.Throws(Of ArgumentException)(Sub() Process.GetProcessById(nsMB2PST_PID))
+        Using zip = ZipFile.OpenRead(pst)
+            Assert.NotEmpty(zip.Entries)
         End Using
     End Sub
 

@@ -15,9 +15,10 @@ Public Class csExport
 
     Public Sub run()
         Dim intRC As Integer
-        ' Server, mailbox and PST path go to the helper as one comma-joined argument with no
-        ' quoting, so a comma or space in any value changes what the helper receives.
-        intRC = Shell(Application.StartupPath & "\nsMB2PST.exe " & Me.mstrExchangeServer & "," & Me.mstrMailbox & "," & Me.mstrPSTPath, AppWinStyle.Hide, True)
+        ' The helper's path is quoted, and server, mailbox and PST path go to it as one quoted
+        ' comma-joined argument, so spaces reach the helper unchanged. Shell does not wait, so it
+        ' returns the process id.
+        intRC = Shell("""" & IO.Path.Combine(Application.StartupPath, "nsMB2PST.exe") & """ """ & Me.mstrExchangeServer & "," & Me.mstrMailbox & "," & Me.mstrPSTPath & """", AppWinStyle.Hide, False)
         'set global variable to store PID
         MdlFunctions.nsMB2PST_PID = intRC
 
@@ -25,6 +26,7 @@ Public Class csExport
         ' Any failure to look up or stop the process is swallowed.
         Try
             myprocess = Process.GetProcessById(intRC)
+            myprocess.WaitForExit()
             If myprocess.HasExited = False Then myprocess.Kill()
         Catch ex As Exception
             ' process could not be closed

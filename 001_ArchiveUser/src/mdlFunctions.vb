@@ -187,7 +187,8 @@ Module mdlFunctions
         Dim procInfo As New ProcessStartInfo
         procInfo.FileName = IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "nsMB2PST.exe")
         ' The three values are joined with commas and quoted as one argument, so spaces and
-        ' backslashes reach the helper unchanged; a comma inside a value still shifts the values.
+        ' backslashes reach the helper unchanged; a comma inside the server or mailbox name still
+        ' shifts the values.
         procInfo.Arguments = """" & strExchangeServer & "," & strMailbox & "," & strPSTPath & """"
         procInfo.WindowStyle = ProcessWindowStyle.Hidden
         procInfo.RedirectStandardError = True

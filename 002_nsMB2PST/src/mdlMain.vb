@@ -4,8 +4,9 @@ Module mdlMain
         Try
             ' Expects "server,mailbox,path". With fewer than three parts the indexing throws, and
             ' the program returns -1 without printing anything.
-            ' Quotes around the argument are taken off first.
-            Dim arguments() As String = Command.Replace("""", "").Split(","c)
+            ' Quotes around the argument are taken off first. The path is the rest after the second
+            ' comma, so it may hold commas itself.
+            Dim arguments() As String = Command.Replace("""", "").Split(New Char() {","c}, 3)
             Dim strExchangeserver As String = arguments(0)
             Dim strMailbox As String = arguments(1)
             Dim strTarget As String = arguments(2)
