@@ -86,11 +86,37 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub Start_WaitsForAPSTThatIsNotThereYet()
+        Dim message = BlockingMessage()
+        Try
+            Ui.Run(Sub(ui)
+                       Dim form = ShowMainForm(ui)
+                       PickJdoe(form, ui)
+                       Dim destination = NewFolder()
+                       form.txtDestinationFolder.Text = destination
+                       form.chkExport2PST.Checked = True
+                       ' The PST goes while the helper waits for the message, which arrives after the first look at the PST.
+                       Dim pst = Path.Combine(destination, "jdoe", "mailboxBackup.pst")
+                       ui.WhenReady(Function() File.Exists(pst),
+                                    Sub()
+                                        File.Delete(pst)
+                                        Threading.Tasks.Task.Run(Sub()
+                                                                     Threading.Thread.Sleep(3000)
+                                                                     File.WriteAllText(message, "x")
+                                                                 End Sub)
+                                    End Sub)
+                       form.cmdExport.PerformClick()
+                       Assert.True(File.Exists(pst))
+                       Assert.DoesNotContain("Error", ArchiveUser.My.MyProject.Forms.frmStatus.txtConsole.Text)
+                   End Sub)
+        Finally
+            Directory.Delete(Path.GetDirectoryName(message), True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Cancel_WhileTheHelperRuns_StopsItAndReturns()
-        ' A message that never finishes arriving keeps the helper copying until it is stopped.
-        Dim waiting = Path.Combine(Mailbox, "Waiting")
-        Directory.CreateDirectory(waiting)
-        Process.Start("mkfifo", Path.Combine(waiting, "0001.eml")).WaitForExit()
+        Dim message = BlockingMessage()
         Try
             Ui.Run(Sub(ui)
                        Dim form = ShowMainForm(ui)
@@ -114,7 +140,7 @@ Public Class ExportTests
                        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(f) TypeOf f Is frmStatus AndAlso f.Visible)
                    End Sub)
         Finally
-            Directory.Delete(waiting, True)
+            Directory.Delete(Path.GetDirectoryName(message), True)
         End Try
     End Sub
 

@@ -20,6 +20,16 @@ Friend Module Sample
         entry.CommitChanges()
     End Sub
 
+    ''' <summary>
+    ''' Adds a message to jdoe's mailbox that never finishes arriving until something is written to
+    ''' it, so the helper keeps copying; returns its path.
+    ''' </summary>
+    Function BlockingMessage() As String
+        Dim message = Path.Combine(Directory.CreateDirectory(Path.Combine(Mailbox, "Waiting")).FullName, "0001.eml")
+        Process.Start("mkfifo", message).WaitForExit()
+        Return message
+    End Function
+
     Function NewFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function

@@ -444,6 +444,7 @@ Public Class frmUserSelection
 
                                 If bMBexportAble = False Then
                                     nblog.Log(Now, "Skipping PST Export: The User " & currentNodeItem.SubItems(0).Text & " is hidden from Exchange AddressLists and can not be resolved against Exchange Server", "", "Full")
+                                    bError = True
                                 Else
 
                                     frmStatus.txtCurrentAction.Text = "Exporting Mailbox to PST"
@@ -517,9 +518,9 @@ Public Class frmUserSelection
 
                                     ' The profile folder is moved to a Profile folder under the
                                     ' user's backup folder, e.g. D:\Backup\jdoe\Profile. With
-                                    ' UICancelOption.DoNothing, cancelling the error dialog raises
-                                    ' no exception.
-                                    FileIO.FileSystem.MoveDirectory(currentNodeItem.SubItems(4).Text, _backupPath & "Profile", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+                                    ' UICancelOption.ThrowException, cancelling the error dialog
+                                    ' counts as an error.
+                                    FileIO.FileSystem.MoveDirectory(currentNodeItem.SubItems(4).Text, _backupPath & "Profile", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.ThrowException)
                                 Catch ex As Exception
                                     nblog.Log(Now, "Error(" & lblPB.Text & "): " & Err.Number, ex.Message, "Full")
 
@@ -553,7 +554,7 @@ Public Class frmUserSelection
                                     ' The home folder is moved from column 5 to a HomeDirectory
                                     ' folder under the user's backup folder, with the same dialog
                                     ' and cancel handling as the profile move.
-                                    FileIO.FileSystem.MoveDirectory(currentNodeItem.SubItems(5).Text, _backupPath & "HomeDirectory", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.DoNothing)
+                                    FileIO.FileSystem.MoveDirectory(currentNodeItem.SubItems(5).Text, _backupPath & "HomeDirectory", FileIO.UIOption.OnlyErrorDialogs, FileIO.UICancelOption.ThrowException)
                                 Catch ex As Exception
                                     nblog.Log(Now, "Error(" & lblPB.Text & "): " & Err.Number, ex.Message, "Full")
 
@@ -608,8 +609,8 @@ Public Class frmUserSelection
                             ' Delete Userobject
                             Try
                                 ' Deletion runs last and only when no earlier step set bError, so
-                                ' a failed mailbox export, XML export, folder move, zip or PST
-                                ' delete keeps the account. The path is looked up again by
+                                ' a failed or skipped mailbox export, XML export, folder move, zip
+                                ' or PST delete keeps the account. The path is looked up again by
                                 ' SAMAccountName instead of using the Tag path.
                                 If chkDelete.Checked = True Then
                                     If bError = False Then
@@ -767,9 +768,9 @@ Public Class frmUserSelection
                 _size = 0
                 Try
                     If _nodeUser.SubItems(4).Text <> "" Then
+                        Dim m_AliasAccount As AliasAccount
+                        m_AliasAccount = Nothing
                         Try
-                            Dim m_AliasAccount As AliasAccount
-                            m_AliasAccount = Nothing
                             If chkGrantPermissions.Checked = True Then
                                 m_AliasAccount = New AliasAccount(txtUser.Text, txtPassword.Text)
                                 ' The alternate account is used only when chkGrantPermissions is
@@ -784,22 +785,23 @@ Public Class frmUserSelection
                             _size = _size / 1024
                             _size = _size / 1024
                             _nodeUser.SubItems.Add(_size & " MB")
-                            If chkGrantPermissions.Checked = True Then
-                                m_AliasAccount.EndImpersonation()
-                            End If
                             pb.Increment(1)
                             My.Application.DoEvents()
                         Catch ex As Exception
                             _nodeUser.SubItems.Add("Error")
+                        Finally
+                            If chkGrantPermissions.Checked = True Then
+                                m_AliasAccount.EndImpersonation()
+                            End If
                         End Try
                     Else
                         _nodeUser.SubItems.Add("")
                     End If
 
                     If _nodeUser.SubItems(5).Text <> "" Then
+                        Dim m_AliasAccount As AliasAccount
+                        m_AliasAccount = Nothing
                         Try
-                            Dim m_AliasAccount As AliasAccount
-                            m_AliasAccount = Nothing
                             If chkGrantPermissions.Checked = True Then
                                 m_AliasAccount = New AliasAccount(txtUser.Text, txtPassword.Text)
                                 m_AliasAccount.BeginImpersonation()
@@ -809,13 +811,14 @@ Public Class frmUserSelection
                             _size = _size / 1024
                             _size = _size / 1024
                             _nodeUser.SubItems.Add(_size & " MB")
-                            If chkGrantPermissions.Checked = True Then
-                                m_AliasAccount.EndImpersonation()
-                            End If
                             pb.Increment(1)
                             My.Application.DoEvents()
                         Catch ex As Exception
                             _nodeUser.SubItems.Add("Error")
+                        Finally
+                            If chkGrantPermissions.Checked = True Then
+                                m_AliasAccount.EndImpersonation()
+                            End If
                         End Try
                     Else
                         _nodeUser.SubItems.Add("")

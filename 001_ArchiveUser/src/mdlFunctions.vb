@@ -40,7 +40,7 @@ Module mdlFunctions
             ' in a message box and "" is returned.
             de = dsRequired.FindOne().GetDirectoryEntry
             _getExchangeServerBySamAcc = de.Properties("msExchHomeServerName").Value.ToString
-            _getExchangeServerBySamAcc = Split(_getExchangeServerBySamAcc, "=")(Split(_getExchangeServerBySamAcc, " ").Length)
+            _getExchangeServerBySamAcc = Split(_getExchangeServerBySamAcc, "=")(Split(_getExchangeServerBySamAcc, "=").Length - 1)
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -136,6 +136,7 @@ Module mdlFunctions
             Dim tstr As TimeSpan = Now - stTime
             ' Bytes to megabytes: 52,428,800 bytes gives 50.
             folderSize = folderSize / 1024 / 1024
+            olNSE.Logoff()
             Return folderSize 'in MB
         Catch ex As Exception
             Return 0
@@ -214,9 +215,10 @@ Module mdlFunctions
         While proc.HasExited = False
             Try
                 System.Threading.Thread.Sleep(250)
-                ' If the PST file cannot be read, for example because it does not exist yet, the
-                ' method returns False at once. The helper is neither waited for nor stopped.
-                iFileSizeNew = CLng(FileIO.FileSystem.GetFileInfo(strPSTPath).Length)
+                ' Until the helper has created the PST file its size counts as 0. If the file cannot
+                ' be read otherwise, the method returns False at once. The helper is neither waited
+                ' for nor stopped.
+                iFileSizeNew = If(FileIO.FileSystem.FileExists(strPSTPath), CLng(FileIO.FileSystem.GetFileInfo(strPSTPath).Length), 0)
                 ' Bytes to whole kilobytes: 1,536,000 bytes gives 1500.
                 iFileSizeNew = CLng(Math.Round(iFileSizeNew / 1024))
                 ' The spinner cycles through - \ | / on each poll, so the status line changes even
@@ -235,7 +237,7 @@ Module mdlFunctions
                 End Select
 
 
-                frmStatus.txtCurrentActionDetails.Text = "PST File Status for " & strMailbox & ": [" & String.Format("{0:n}", iFileSizeNew.ToString) & " KB] " & startCheckTimerText
+                frmStatus.txtCurrentActionDetails.Text = "PST File Status for " & strMailbox & ": [" & String.Format("{0:n}", iFileSizeNew) & " KB] " & startCheckTimerText
                 iFileSizeOld = iFileSizeNew
                 Application.DoEvents()
                 Try
@@ -421,7 +423,7 @@ Module mdlFunctions
 
                             startCheckTimerText = "-"
                     End Select
-                    frmStatus.txtCurrentActionDetails.Text = "Destination ZIP File Size: " & String.Format("{0:n}", iFileSizeNew.ToString) & " KB " & startCheckTimerText
+                    frmStatus.txtCurrentActionDetails.Text = "Destination ZIP File Size: " & String.Format("{0:n}", iFileSizeNew) & " KB " & startCheckTimerText
                     iFileSizeOld = iFileSizeNew
                     Application.DoEvents()
                 Catch ex As Exception
