@@ -133,7 +133,6 @@ Public Class ExportTests
                                         End Function
                        ui.WhenReady(helperRuns, Sub() ArchiveUser.My.MyProject.Forms.frmStatus.cmdCancel.PerformClick())
                        ui.Answer("Yes")
-                       ui.Answer("Yes")
                        form.cmdExport.PerformClick()
                        Assert.Throws(Of ArgumentException)(Sub() Process.GetProcessById(nsMB2PST_PID))
                        Assert.True(form.Visible)

@@ -39,6 +39,7 @@ Public Class frmStatus
 
                 End Try
 
+                _isRunning = False
                 Me.Close()
                 frmUserSelection.Show()
             Else
@@ -54,7 +55,7 @@ Public Class frmStatus
     Private Sub cmdOpenFolder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdOpenFolder.Click
         ' Explorer is only started when a backup folder has been set for the current user.
         If frmUserSelection._curUsersBackupFolder <> "" Then
-            Shell("explorer.exe " + frmUserSelection._curUsersBackupFolder, AppWinStyle.NormalFocus)
+            Shell("explorer.exe """ + frmUserSelection._curUsersBackupFolder + """", AppWinStyle.NormalFocus)
         End If
     End Sub
 End Class

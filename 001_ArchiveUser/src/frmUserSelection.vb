@@ -53,9 +53,14 @@ Public Class frmUserSelection
                 ' Picks coming from the global catalog arrive as GC: paths. They are rebuilt as an
                 ' LDAP path from distinguishedName, so the duplicate check and the Tag hold the
                 ' same LDAP form for every entry.
+                ' A GC: path that cannot be resolved is kept, so the other picked objects are still
+                ' added.
                 If Strings.Left(ad.UPN, 3) = "GC:" Then
-                    Dim srch As New DirectoryServices.DirectoryEntry(ad.UPN)
-                    ad.UPN = "LDAP://" & srch.Properties.Item("distinguishedname").Value.ToString
+                    Try
+                        Dim srch As New DirectoryServices.DirectoryEntry(ad.UPN)
+                        ad.UPN = "LDAP://" & srch.Properties.Item("distinguishedname").Value.ToString
+                    Catch ex As Exception
+                    End Try
                 End If
 
                 ' Items whose Tag already equals this path are skipped, so picking a user twice
@@ -80,8 +85,8 @@ Public Class frmUserSelection
                         If bLicFilePresent = False Then
                             ' Trial mode admits only the account whose SAMAccountName equals the
                             ' part after the backslash in the current Windows identity. A name
-                            ' without a backslash throws here, and the empty Catch below then
-                            ' drops this user without a message.
+                            ' without a backslash throws here, and the Catch below then drops
+                            ' this user with a message.
                             If WindowsIdentity.GetCurrent().Name.Split("\")(1) <> objADE.Properties.Item("samaccountname").Value.ToString Then
                                 denied = True
                                 MsgBox("In Trial-Mode, you can only progress yourself (" & WindowsIdentity.GetCurrent().Name.Split("\")(1) & ")", MsgBoxStyle.Information, msgtitle)
@@ -150,6 +155,7 @@ Public Class frmUserSelection
                             End If
                         End If
                     Catch ex As Exception
+                        MsgBox("Error reading " & ad.UPN & ": " & ex.Message, MsgBoxStyle.Critical, msgtitle)
                     End Try
                 End If
                 bExists = False
@@ -439,6 +445,7 @@ Public Class frmUserSelection
                                         bMBexportAble = True
 
                                     End If
+                                    de.Dispose()
                                 Catch ex As Exception
                                 End Try
 
@@ -650,7 +657,7 @@ Public Class frmUserSelection
                             nblog = Nothing
                         End If
                     Catch ex As Exception
-
+                        log.Log(Now, "Error(" & lblPB.Text & "): " & Err.Number, ex.Message, "Full")
                     End Try
 
                     ' Adds a blank line on the console between users.
@@ -767,6 +774,10 @@ Public Class frmUserSelection
                 Dim _size As Long
                 _size = 0
                 Try
+                    ' Sizes from an earlier click are replaced.
+                    While _nodeUser.SubItems.Count > 6
+                        _nodeUser.SubItems.RemoveAt(6)
+                    End While
                     If _nodeUser.SubItems(4).Text <> "" Then
                         Dim m_AliasAccount As AliasAccount
                         m_AliasAccount = Nothing

@@ -12,16 +12,18 @@ Public Class mb2pst
     Public Function mm(ByVal strExchangeServer As String, ByVal strMailbox As String, ByVal strPSTPath As String) As Integer
         _ex = Nothing
         errnr = 0
+        Dim objSession As Redemption.RDOSession = Nothing
+        Dim objBackupStore As RDOStore = Nothing
         Try
             Dim strTempName As String = "BACKUP_" & strMailbox
-            Dim objSession As Redemption.RDOSession = New RDOSession()
+            objSession = New RDOSession()
             objSession.LogonExchangeMailbox(strMailbox, strExchangeServer)
 
             Dim objStores As RDOStores = objSession.Stores
             Dim objDefaultStore As RDOStore = objStores.DefaultStore
             Dim objRoot As RDOFolder = objDefaultStore.IPMRootFolder
 
-            Dim objBackupStore As RDOStore = objStores.AddPSTStore(strPSTPath, 1, strMailbox & " (ArchiveUsers)")
+            objBackupStore = objStores.AddPSTStore(strPSTPath, 1, strMailbox & " (ArchiveUsers)")
 
             For Each RootItem As RDOFolder In objRoot.Folders
                 RootItem.CopyTo(objBackupStore.IPMRootFolder)
@@ -52,6 +54,13 @@ Public Class mb2pst
         Catch ex As Exception
             errnr = Err.Number
             _ex = ex
+            ' A failed copy still takes the store out of the session and logs off.
+            Try
+                If objBackupStore IsNot Nothing Then objBackupStore.Remove()
+                objSession.Logoff()
+            Catch ex2 As Exception
+
+            End Try
             Return -1
         End Try
     End Function
