@@ -95,7 +95,8 @@ Public Class ExportTests
                        Dim destination = NewFolder()
                        form.txtDestinationFolder.Text = destination
                        form.chkExport2PST.Checked = True
-                       ' The PST goes while the helper waits for the message, which arrives after the first look at the PST.
+                       ' The PST goes while the helper waits for the message, which arrives after
+                       ' _copyMailbox2PST's first look at the PST.
                        Dim pst = Path.Combine(destination, "jdoe", "mailboxBackup.pst")
                        ui.WhenReady(Function() File.Exists(pst),
                                     Sub()
