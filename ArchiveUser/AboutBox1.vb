@@ -33,7 +33,7 @@ Partial Public NotInheritable Class AboutBox1
         Me.Tag = True
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles link.LinkClicked
+    Private Sub link_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles link.LinkClicked
         'Launch support email
         If bLicFilePresent Then
             ' The subject is not URL-encoded, so an ampersand or question mark in the company name

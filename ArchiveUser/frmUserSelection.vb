@@ -57,8 +57,8 @@ Public Class frmUserSelection
                 ' added.
                 If Strings.Left(ad.UPN, 3) = "GC:" Then
                     Try
-                        Dim srch As New DirectoryServices.DirectoryEntry(ad.UPN)
-                        ad.UPN = "LDAP://" & srch.Properties.Item("distinguishedname").Value.ToString
+                        Dim objGC As New DirectoryServices.DirectoryEntry(ad.UPN)
+                        ad.UPN = "LDAP://" & objGC.Properties.Item("distinguishedname").Value.ToString
                     Catch ex As Exception
                     End Try
                 End If
@@ -300,19 +300,17 @@ Public Class frmUserSelection
                 Exit Sub
             End If
 
-            Dim denied As Boolean
-            denied = False
+            Dim bActionSelected As Boolean
+            bActionSelected = False
 
-            ' Here denied ends True once any action box is checked, and False means nothing was
-            ' selected.
-            If chkMoveProfile.Checked = True Then denied = True
-            If denied = False And chkCompressPST.Checked = True Then denied = True
-            If denied = False And chkDelete.Checked = True Then denied = True
-            If denied = False And chkExport2PST.Checked = True Then denied = True
-            If denied = False And chkExportXML.Checked = True Then denied = True
-            If denied = False And chkHomeDirectory.Checked = True Then denied = True
+            If chkMoveProfile.Checked = True Then bActionSelected = True
+            If bActionSelected = False And chkCompressPST.Checked = True Then bActionSelected = True
+            If bActionSelected = False And chkDelete.Checked = True Then bActionSelected = True
+            If bActionSelected = False And chkExport2PST.Checked = True Then bActionSelected = True
+            If bActionSelected = False And chkExportXML.Checked = True Then bActionSelected = True
+            If bActionSelected = False And chkHomeDirectory.Checked = True Then bActionSelected = True
 
-            If denied = False Then
+            If bActionSelected = False Then
                 MsgBox("Please select at least one action to take.", MsgBoxStyle.Information, msgtitle)
                 Exit Sub
             End If

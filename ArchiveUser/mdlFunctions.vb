@@ -269,17 +269,17 @@ Module mdlFunctions
 
 
         For Each p As String In objUser.Properties.PropertyNames
-            Dim properyValueAsString As String = String.Empty
+            Dim propertyValueAsString As String = String.Empty
             For Each o As Object In objUser.Properties(p)
                 ' Multi-valued attributes are joined with ";", so values A and B are stored as
                 ' "A;B". The trailing separator is removed below.
-                properyValueAsString &= System.Convert.ToString(o) & ";"
+                propertyValueAsString &= System.Convert.ToString(o) & ";"
             Next
-            properyValueAsString = properyValueAsString.Substring(0, properyValueAsString.Length - 1)
+            propertyValueAsString = propertyValueAsString.Substring(0, propertyValueAsString.Length - 1)
             ' Each attribute loads and rewrites the whole XML file once. The account name becomes
             ' the root element and the attribute name the child element, so both must be valid XML
             ' names.
-            _saveXMLNode(pstrXMLFilePath, pstrUserSAMAccountName, p, properyValueAsString)
+            _saveXMLNode(pstrXMLFilePath, pstrUserSAMAccountName, p, propertyValueAsString)
         Next
     End Sub
     Public Sub _saveXMLNode(ByVal strXmlFilePath As String, ByVal strRootNodeName As String, ByVal strValueName As String, ByVal strValue As String)
@@ -287,7 +287,7 @@ Module mdlFunctions
         ' With no resolver, DTDs and external entities referenced by the file are not fetched.
         doc.XmlResolver = Nothing
         Dim rootNode As System.Xml.XmlNode
-        Dim xmlNodeListDoc As System.Xml.XmlNode
+        Dim valueNode As System.Xml.XmlNode
         'try to open file
         Try
             ' If the file is missing or cannot be parsed, a new document holding only the root is
@@ -312,19 +312,19 @@ Module mdlFunctions
         If Not IsNothing(rootNode) Then
 
             Try
-                xmlNodeListDoc = doc.SelectSingleNode(strRootNodeName & "/" & strValueName)
+                valueNode = doc.SelectSingleNode(strRootNodeName & "/" & strValueName)
             Catch e As Exception
 
             End Try
             ' An existing element for this attribute is reused, so a repeated name keeps only the
             ' latest value.
-            If IsNothing(xmlNodeListDoc) Then
-                xmlNodeListDoc = doc.CreateElement(strValueName)
-                rootNode.AppendChild(xmlNodeListDoc)
+            If IsNothing(valueNode) Then
+                valueNode = doc.CreateElement(strValueName)
+                rootNode.AppendChild(valueNode)
             End If
             'set node-value
-            If Not IsNothing(xmlNodeListDoc) Then
-                xmlNodeListDoc.InnerText = strValue
+            If Not IsNothing(valueNode) Then
+                valueNode.InnerText = strValue
                 doc.Save(strXmlFilePath)
             End If
         End If

@@ -9,7 +9,7 @@ Public Class mb2pst
     ''' Returns 0 on success and -1 on failure. On failure, _ex and errnr hold the exception and its
     ''' Err.Number. Both are cleared at the start of every call.
     ''' </summary>
-    Public Function mm(ByVal strExchangeServer As String, ByVal strMailbox As String, ByVal strPSTPath As String) As Integer
+    Public Function CopyToPST(ByVal strExchangeServer As String, ByVal strMailbox As String, ByVal strPSTPath As String) As Integer
         _ex = Nothing
         errnr = 0
         Dim objSession As Redemption.RDOSession = Nothing

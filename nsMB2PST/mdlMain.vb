@@ -12,8 +12,8 @@ Module mdlMain
             Dim strTarget As String = arguments(2)
 
             Using o As mb2pst = New mb2pst
-                Main = o.mm(strExchangeserver, strMailbox, strTarget)
-                ' The message and error number print only when mm failed.
+                Main = o.CopyToPST(strExchangeserver, strMailbox, strTarget)
+                ' The message and error number print only when CopyToPST failed.
                 If IsNothing(o._ex) = False Then
                     Console.WriteLine(o._ex.Message)
                     Console.WriteLine(o.errnr.ToString())
