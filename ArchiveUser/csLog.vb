@@ -35,7 +35,7 @@ Public Class csLog
         ' The date goes in front of the file name and the folder is kept, e.g. C:\logs\run.xml on
         ' 5 March becomes C:\logs\<year>_3_5_run.xml. A name with no backslash gets only the
         ' prefix.
-        LogFile = Left(LogFile, Len(LogFile) - Len(Split(LogFile, "\")(LogFile.Split("\").Length - 1))) & strDate & "_" & strFileName
+        LogFile = Left(LogFile, Len(LogFile) - Len(strFileName)) & strDate & "_" & strFileName
         Me.mConfigFileName = LogFile
 
         Me.DSoptions = New Data.DataSet("LogFile")

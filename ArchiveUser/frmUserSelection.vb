@@ -503,8 +503,6 @@ Public Class frmUserSelection
 
                                 ' Move Profilepath
                                 Try
-                                    Dim fs As New FileIO.FileSystem
-
                                     lblPB.Text = "Moving Profilefolder"
                                     nblog.Log(Now, "Moving Profilefolder", "", "Full")
 
@@ -542,8 +540,6 @@ Public Class frmUserSelection
                             If chkHomeDirectory.Checked = True Then
                                 ' Move Homedirectory
                                 Try
-                                    Dim fs As New FileIO.FileSystem
-
                                     lblPB.Text = "Moving HomeDirectory"
                                     nblog.Log(Now, "Moving HomeDirectory", "", "Full")
 

@@ -58,8 +58,7 @@ Module mdlFunctions
             ' The server is the text after the last "=", so a value ending in "/cn=SRV01" yields
             ' "SRV01". Any failure, including no matching account, returns "".
             Dim x As String() = objUser.Properties("msExchHomeServerName").Value.ToString.Split(New Char() {"="c})
-            Dim d As String = x(x.Length - 1).ToString
-            getExchangeServerBySamAcc = d
+            getExchangeServerBySamAcc = x(x.Length - 1)
         Catch ex As Exception
             Return ""
         End Try
@@ -117,23 +116,19 @@ Module mdlFunctions
     ''' The value returned is in megabytes, and any failure, including the logon, returns 0.
     ''' itemcount counts folders visited and is only added to, so the caller sets its start value.
     ''' </summary>
-    Public Function _getMailboxSize(ByVal pstrSAMAccount As String, ByRef itemcount As Integer) As Double 'in KB
+    Public Function _getMailboxSize(ByVal pstrSAMAccount As String, ByRef itemcount As Integer) As Double 'in MB
         Try
             Dim folderSize As Double = 0
             Dim folder As Redemption.RDOFolder
-            Dim Tempr As Object
             Dim olNSE As New RDOSession
             olNSE.LogonExchangeMailbox(pstrSAMAccount, getExchangeServerBySamAcc(pstrSAMAccount))
             Dim olRoot As Redemption.RDOFolder
             olRoot = olNSE.Stores.DefaultStore.IPMRootFolder
-            Tempr = olRoot.Fields(CdoPR_MESSAGE_SIZE)
-            folderSize += Tempr
-            Dim stTime As Date = Now
+            folderSize += olRoot.Fields(CdoPR_MESSAGE_SIZE)
             For Each folder In olRoot.Folders
                 itemcount += 1
                 folderSize += _getMAPIFolderSize(folder, itemcount)
             Next
-            Dim tstr As TimeSpan = Now - stTime
             ' Bytes to megabytes: 52,428,800 bytes gives 50.
             folderSize = folderSize / 1024 / 1024
             olNSE.Logoff()
@@ -163,9 +158,7 @@ Module mdlFunctions
         Catch ex As Exception
         End Try
         Try
-            Dim temp As Object
-            temp = folder.Fields(CdoPR_MESSAGE_SIZE)
-            topFolderSize = topFolderSize + temp
+            topFolderSize = topFolderSize + folder.Fields(CdoPR_MESSAGE_SIZE)
         Catch ex As Exception
             Return topFolderSize
         End Try
@@ -176,14 +169,9 @@ Module mdlFunctions
 
 
     Public Function _copyMailbox2PST(ByVal strExchangeServer As String, ByVal strMailbox As String, ByVal strPSTPath As String, ByRef log As csLog) As Boolean
-        Dim iFileSizeOld As Long
-        Dim iLastSizeChange As Integer
         Dim iFileSizeNew As Long
-        Debug.Print("" & Application.StartupPath & "\nsMB2PST.exe " & strExchangeServer & "," & strMailbox & "," & strPSTPath)
-        iFileSizeOld = 0
+        Debug.Print(Application.StartupPath & "\nsMB2PST.exe " & strExchangeServer & "," & strMailbox & "," & strPSTPath)
         iFileSizeNew = 0
-        iLastSizeChange = 0
-        Dim exportError As Boolean = False
 
         Dim procInfo As New ProcessStartInfo
         procInfo.FileName = IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "nsMB2PST.exe")
@@ -218,7 +206,7 @@ Module mdlFunctions
                 ' Until the helper has created the PST file its size counts as 0. If the file cannot
                 ' be read otherwise, the method returns False at once. The helper is neither waited
                 ' for nor stopped.
-                iFileSizeNew = If(FileIO.FileSystem.FileExists(strPSTPath), CLng(FileIO.FileSystem.GetFileInfo(strPSTPath).Length), 0)
+                iFileSizeNew = If(FileIO.FileSystem.FileExists(strPSTPath), FileIO.FileSystem.GetFileInfo(strPSTPath).Length, 0)
                 ' Bytes to whole kilobytes: 1,536,000 bytes gives 1500.
                 iFileSizeNew = CLng(Math.Round(iFileSizeNew / 1024))
                 ' The spinner cycles through - \ | / on each poll, so the status line changes even
@@ -238,14 +226,7 @@ Module mdlFunctions
 
 
                 frmStatus.txtCurrentActionDetails.Text = "PST File Status for " & strMailbox & ": [" & String.Format("{0:n}", iFileSizeNew) & " KB] " & startCheckTimerText
-                iFileSizeOld = iFileSizeNew
                 Application.DoEvents()
-                Try
-
-
-                Catch ex As Exception
-
-                End Try
             Catch ex As Exception
                 Return False
             End Try
@@ -385,18 +366,11 @@ Module mdlFunctions
 
     Public Function zip(ByVal strSourceDir As String, ByVal strDestFile As String, ByVal strFileFilter As String) As Boolean
         Try
-            Dim strRelativePathInZip As String
             Dim zipThread As Threading.Thread
             Dim MY_ZIP As csZipThread
-            Dim iFileSizeOld As Long
-            Dim iLastSizeChange As Integer
             Dim iFileSizeNew As Long
             Dim startCheckTimerText As String = ""
-            iFileSizeOld = 0
             iFileSizeNew = 0
-            iLastSizeChange = 0
-            Dim strFilter As String
-            strFilter = strFileFilter
             ' The archive is written on a worker thread while this thread polls the file size and
             ' keeps the form responsive.
             MY_ZIP = New csZipThread(strDestFile, strSourceDir, strFileFilter)
@@ -408,7 +382,7 @@ Module mdlFunctions
                     System.Threading.Thread.Sleep(250)
                     ' If the destination file cannot be read, the worker is aborted and False is
                     ' returned.
-                    iFileSizeNew = CLng(FileIO.FileSystem.GetFileInfo(strDestFile).Length)
+                    iFileSizeNew = FileIO.FileSystem.GetFileInfo(strDestFile).Length
                     iFileSizeNew = CLng(Math.Round(iFileSizeNew / 1024))
                     Select Case startCheckTimerText
                         Case ""
@@ -424,7 +398,6 @@ Module mdlFunctions
                             startCheckTimerText = "-"
                     End Select
                     frmStatus.txtCurrentActionDetails.Text = "Destination ZIP File Size: " & String.Format("{0:n}", iFileSizeNew) & " KB " & startCheckTimerText
-                    iFileSizeOld = iFileSizeNew
                     Application.DoEvents()
                 Catch ex As Exception
                     Try

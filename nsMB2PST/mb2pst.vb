@@ -15,7 +15,6 @@ Public Class mb2pst
         Dim objSession As Redemption.RDOSession = Nothing
         Dim objBackupStore As RDOStore = Nothing
         Try
-            Dim strTempName As String = "BACKUP_" & strMailbox
             objSession = New RDOSession()
             objSession.LogonExchangeMailbox(strMailbox, strExchangeServer)
 
