@@ -10,13 +10,13 @@ Partial Public NotInheritable Class AboutBox1
             Dim applicationTitle As String = LIC.ProductName
             Me.Text = String.Format("Info {0}", applicationTitle)
             ' Initialize all of the text displayed on the About Box.
-            Me.LabelProductName.Text = MdlFunctions.LIC.ProductName
-            Me.LabelVersion.Text = String.Format("Version {0}", MdlFunctions.LIC.Versionnnumber)
+            Me.LabelProductName.Text = mdlFunctions.LIC.ProductName
+            Me.LabelVersion.Text = String.Format("Version {0}", mdlFunctions.LIC.Versionnnumber)
             Me.LabelCopyright.Text = My.Application.Info.Copyright
             Me.LabelCompanyName.Text = My.Application.Info.CompanyName
             ' IIf evaluates both branches, so LimitNumber.ToString runs even for an unlimited
             ' licence, and the result is joined as Object text.
-            Me.TextBoxDescription.Text = "Licensed for " & vbCrLf & MdlFunctions.LIC.CompanyName & vbCrLf & MdlFunctions.LIC.CompanyAddress & vbCrLf & vbCrLf & IIf(MdlFunctions.LIC.IsLimitedNumber = True, "Object Limitation: " & MdlFunctions.LIC.LimitNumber.ToString, "Unlimited License") & vbCrLf & vbCrLf & IIf(MdlFunctions.LIC.IsTrial, "TRIAL VERSION" & vbCrLf, "") & "Suppport will End on: " & MdlFunctions.LIC.SupportEndDate
+            Me.TextBoxDescription.Text = "Licensed for " & vbCrLf & mdlFunctions.LIC.CompanyName & vbCrLf & mdlFunctions.LIC.CompanyAddress & vbCrLf & vbCrLf & IIf(mdlFunctions.LIC.IsLimitedNumber = True, "Object Limitation: " & mdlFunctions.LIC.LimitNumber.ToString, "Unlimited License") & vbCrLf & vbCrLf & IIf(mdlFunctions.LIC.IsTrial, "TRIAL VERSION" & vbCrLf, "") & "Suppport will End on: " & mdlFunctions.LIC.SupportEndDate
         Else
             ' Set the title of the form.
             Dim applicationTitle As String = "Archive Users TRIAL"
@@ -38,7 +38,7 @@ Partial Public NotInheritable Class AboutBox1
         If bLicFilePresent Then
             ' The subject is not URL-encoded, so an ampersand or question mark in the company name
             ' goes into the mailto link unchanged.
-            System.Diagnostics.Process.Start("mailto:support@vendor.example?subject=" & MdlFunctions.LIC.ProductName & " " & MdlFunctions.LIC.Versionnnumber & " Support Request (" & MdlFunctions.LIC.CompanyName.ToString & ")")
+            System.Diagnostics.Process.Start("mailto:support@vendor.example?subject=" & mdlFunctions.LIC.ProductName & " " & mdlFunctions.LIC.Versionnnumber & " Support Request (" & mdlFunctions.LIC.CompanyName.ToString & ")")
         Else
             ' This is a fixed subject because no licence data is available without the file.
             System.Diagnostics.Process.Start("mailto:support@vendor.example?subject=Archive Users Trial 1.0 Support Request")

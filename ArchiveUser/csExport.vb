@@ -20,7 +20,7 @@ Public Class csExport
         ' returns the process id.
         intRC = Shell("""" & IO.Path.Combine(Application.StartupPath, "nsMB2PST.exe") & """ """ & Me.mstrExchangeServer & "," & Me.mstrMailbox & "," & Me.mstrPSTPath & """", AppWinStyle.Hide, False)
         'set global variable to store PID
-        MdlFunctions.nsMB2PST_PID = intRC
+        mdlFunctions.nsMB2PST_PID = intRC
 
         Dim myprocess As Process
         ' Any failure to look up or stop the process is swallowed.

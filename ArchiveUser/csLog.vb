@@ -75,7 +75,7 @@ Public Class csLog
             Me.mConfigFileName = ConfigFile
             Me.DSoptions.WriteXml(ConfigFile)
         Catch ex As Exception
-            MsgBox("Error writing Logfile: " & ex.Message, MsgBoxStyle.Critical, MdlFunctions.msgtitle)
+            MsgBox("Error writing Logfile: " & ex.Message, MsgBoxStyle.Critical, mdlFunctions.msgtitle)
         End Try
 
     End Sub

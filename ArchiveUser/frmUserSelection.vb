@@ -1,5 +1,5 @@
 Imports System.DirectoryServices
-Imports System.io
+Imports System.IO
 Imports System.Security.Principal
 Imports nsLogPST
 Imports nsLicense
@@ -106,7 +106,7 @@ Public Class frmUserSelection
                                 LVAddUser.SubItems.Add("")
                             End Try
                             Try
-                                LVAddUser.SubItems.add(objADE.Properties.Item("mail").Value.ToString)
+                                LVAddUser.SubItems.Add(objADE.Properties.Item("mail").Value.ToString)
                             Catch ex As Exception
                                 LVAddUser.SubItems.Add("")
                             End Try
@@ -332,7 +332,6 @@ Public Class frmUserSelection
             Me.Cursor = Cursors.WaitCursor
 
 
-            ' !!!! SHOW WINDOW here
             frmStatus.Show()
 
             Me.Hide()
@@ -423,7 +422,7 @@ Public Class frmUserSelection
                             End Try
 
 
-                            ' 1. Mailbox Export
+                            ' Mailbox Export
                             If chkExport2PST.Checked = True Then
 
 
